@@ -43,5 +43,28 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("9600")> _
+        Public Property BaudRate() As Integer
+            Get
+                Return CType(Me("BaudRate"), Integer)
+            End Get
+            Set(ByVal value As Integer)
+                Me("BaudRate") = value
+            End Set
+        End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.BRIMEREX.My.MySettings
+            Get
+                Return Global.BRIMEREX.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace

@@ -7,7 +7,7 @@ Public Class MainForm
     Private Const FT_PURGE_TX As Integer = 2
 
     ' The open device's handle; 0 when none is open.
-    Private lngHandle As Integer
+    Private lngHandle As IntPtr
 
     ' Shows a non-zero D2XX status with the call's name; the job goes on only when it is FT_OK.
     Private Function StatusOK(ByVal strCall As String, ByVal lngStatus As Integer) As Boolean

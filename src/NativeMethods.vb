@@ -22,9 +22,9 @@ Friend NotInheritable Class NativeMethods
     ''' </summary>
     <System.Runtime.InteropServices.DllImport("FTD2XX.DLL", _
     EntryPoint:="FT_ListDevices", _
-    CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
+    CharSet:=System.Runtime.InteropServices.CharSet.Ansi)> _
     Friend Shared Function FT_GetDeviceString(ByVal lngDeviceIndex As Integer, _
-                 ByVal lpszDeviceString As String, _
+                 <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.VBByRefStr)> ByRef lpszDeviceString As String, _
                  ByVal lngFlags As Integer) As Integer
     End Function
 
@@ -37,7 +37,7 @@ Friend NotInheritable Class NativeMethods
           CharSet:=System.Runtime.InteropServices.CharSet.Ansi, _
           ExactSpelling:=True, _
           SetLastError:=True)> _
-    Friend Shared Function FT_GetDeviceInfo(ByVal lngHandle As Integer, _
+    Friend Shared Function FT_GetDeviceInfo(ByVal lngHandle As IntPtr, _
                                      ByRef lngFT_Type As Integer, _
                                      ByRef lngID As Integer, _
                                      <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.VBByRefStr)> ByRef pucSerialNumber As String, _
@@ -53,13 +53,13 @@ Friend NotInheritable Class NativeMethods
             EntryPoint:="FT_Open", _
             CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
     Friend Shared Function FT_OpenByIndex(ByVal intDeviceNumber As Integer, _
-                                   ByRef lngHandle As Integer) As Integer
+                                   ByRef lngHandle As IntPtr) As Integer
     End Function
 
     <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
                     EntryPoint:="FT_Close", _
                     CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
-    Friend Shared Function FT_Close(ByVal lngHandle As Integer) As Integer
+    Friend Shared Function FT_Close(ByVal lngHandle As IntPtr) As Integer
     End Function
 
     ''' <summary>
@@ -69,7 +69,7 @@ Friend NotInheritable Class NativeMethods
     <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
                     EntryPoint:="FT_Read", _
                     CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
-    Friend Shared Function FT_Read_Bytes(ByVal lngHandle As Integer, _
+    Friend Shared Function FT_Read_Bytes(ByVal lngHandle As IntPtr, _
                                   ByRef lpvBuffer As Byte, _
                                   ByVal lngBufferSize As Integer, _
                                   ByRef lngBytesReturned As Integer) As Integer
@@ -82,7 +82,7 @@ Friend NotInheritable Class NativeMethods
     <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
                     EntryPoint:="FT_Write", _
                     CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
-    Friend Shared Function FT_Write_Bytes(ByVal lngHandle As Integer, _
+    Friend Shared Function FT_Write_Bytes(ByVal lngHandle As IntPtr, _
                                   ByRef lpvBuffer As Byte, _
                                   ByVal lngBufferSize As Integer, _
                                   ByRef lngBytesWritten As Integer) As Integer
@@ -91,14 +91,14 @@ Friend NotInheritable Class NativeMethods
     <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
                     EntryPoint:="FT_SetBaudRate", _
                     CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
-    Friend Shared Function FT_SetBaudRate(ByVal lngHandle As Integer, _
+    Friend Shared Function FT_SetBaudRate(ByVal lngHandle As IntPtr, _
                                    ByVal lngBaudRate As Integer) As Integer
     End Function
 
     <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
                     EntryPoint:="FT_SetDataCharacteristics", _
                     CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
-    Friend Shared Function FT_SetDataCharacteristics(ByVal lngHandle As Integer, _
+    Friend Shared Function FT_SetDataCharacteristics(ByVal lngHandle As IntPtr, _
                                               ByVal byWordLength As Byte, _
                                               ByVal byStopBits As Byte, _
                                               ByVal byParity As Byte) As Integer
@@ -107,7 +107,7 @@ Friend NotInheritable Class NativeMethods
     <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
                     EntryPoint:="FT_SetFlowControl", _
                     CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
-    Friend Shared Function FT_SetFlowControl(ByVal lngHandle As Integer, _
+    Friend Shared Function FT_SetFlowControl(ByVal lngHandle As IntPtr, _
                                       ByVal intFlowControl As Integer, _
                                       ByVal byXonChar As Byte, _
                                       ByVal byXoffChar As Byte) As Integer
@@ -116,7 +116,7 @@ Friend NotInheritable Class NativeMethods
     <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
                     EntryPoint:="FT_Purge", _
                     CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
-    Friend Shared Function FT_Purge(ByVal lngHandle As Integer, _
+    Friend Shared Function FT_Purge(ByVal lngHandle As IntPtr, _
                              ByVal lngMask As Integer) As Integer
     End Function
 
@@ -127,7 +127,7 @@ Friend NotInheritable Class NativeMethods
     <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
             EntryPoint:="FT_GetQueueStatus", _
             CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
-    Friend Shared Function FT_GetQueueStatus(ByVal lngHandle As Integer, _
+    Friend Shared Function FT_GetQueueStatus(ByVal lngHandle As IntPtr, _
                                       ByRef lngRxBytes As Integer) As Integer
     End Function
 End Class

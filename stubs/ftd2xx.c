@@ -14,7 +14,7 @@ enum { FT_OK, FT_INVALID_HANDLE, FT_DEVICE_NOT_FOUND, FT_DEVICE_NOT_OPENED,
 #define MAX_DEVICES 16
 #define QUEUE_SIZE 4096
 
-static struct {
+static struct device {
     int open, baud_rate, flow;
     unsigned char word_length, stop_bits, parity, xon, xoff;
     unsigned int length;
@@ -40,11 +40,12 @@ static int device_field(int index, int field, char *text, size_t size)
     return 1;
 }
 
+/* A handle points at its device, as the driver's own handles are pointers. */
 #define CHECK_HANDLE \
-    if (handle < 1 || handle > MAX_DEVICES || !devices[handle - 1].open) return FT_INVALID_HANDLE
-#define DEVICE devices[handle - 1]
+    if (handle < devices || handle >= devices + MAX_DEVICES || !handle->open) return FT_INVALID_HANDLE
+#define DEVICE (*handle)
 
-int FT_ListDevices(void *arg1, uint16_t *arg2, unsigned int flags)
+int FT_ListDevices(void *arg1, char *arg2, unsigned int flags)
 {
     char text[64];
     int i = 0;
@@ -54,41 +55,40 @@ int FT_ListDevices(void *arg1, uint16_t *arg2, unsigned int flags)
         return FT_OK;
     }
     if (!(flags & FT_LIST_BY_INDEX)) return FT_INVALID_PARAMETER;
-    if (!device_field((int)(intptr_t)arg1, (flags & FT_OPEN_BY_DESCRIPTION) != 0, text,
+    if (!device_field((int)(intptr_t)arg1, (flags & FT_OPEN_BY_DESCRIPTION) != 0, arg2,
                       flags & FT_OPEN_BY_DESCRIPTION ? 64 : 16))
         return FT_DEVICE_NOT_FOUND;
-    do arg2[i] = (unsigned char)text[i]; while (text[i++]);
     return FT_OK;
 }
 
-int FT_Open(int index, int *handle)
+int FT_Open(int index, struct device **handle)
 {
     char text[16];
     if (!device_field(index, 0, text, sizeof text)) return FT_DEVICE_NOT_FOUND;
     if (devices[index].open) return FT_DEVICE_NOT_OPENED;
     devices[index].open = 1;
-    *handle = index + 1;
+    *handle = &devices[index];
     return FT_OK;
 }
 
-int FT_GetDeviceInfo(int handle, int *type, int *id, char *serial, char *description, void *dummy)
+int FT_GetDeviceInfo(struct device *handle, int *type, int *id, char *serial, char *description, void *dummy)
 {
     CHECK_HANDLE;
     *type = 5; /* FT_DEVICE_232R */
     *id = 0x04036001;
-    device_field(handle - 1, 0, serial, 16);
-    device_field(handle - 1, 1, description, 64);
+    device_field(handle - devices, 0, serial, 16);
+    device_field(handle - devices, 1, description, 64);
     return FT_OK;
 }
 
-int FT_Close(int handle)
+int FT_Close(struct device *handle)
 {
     CHECK_HANDLE;
     memset(&DEVICE, 0, sizeof DEVICE);
     return FT_OK;
 }
 
-int FT_Read(int handle, unsigned char *buffer, unsigned int size, unsigned int *returned)
+int FT_Read(struct device *handle, unsigned char *buffer, unsigned int size, unsigned int *returned)
 {
     CHECK_HANDLE;
     if (size > DEVICE.length) size = DEVICE.length;
@@ -99,7 +99,7 @@ int FT_Read(int handle, unsigned char *buffer, unsigned int size, unsigned int *
     return FT_OK;
 }
 
-int FT_Write(int handle, const unsigned char *buffer, unsigned int size, unsigned int *written)
+int FT_Write(struct device *handle, const unsigned char *buffer, unsigned int size, unsigned int *written)
 {
     CHECK_HANDLE;
     if (size > QUEUE_SIZE - DEVICE.length) size = QUEUE_SIZE - DEVICE.length;
@@ -109,7 +109,7 @@ int FT_Write(int handle, const unsigned char *buffer, unsigned int size, unsigne
     return FT_OK;
 }
 
-int FT_SetBaudRate(int handle, unsigned int baud_rate)
+int FT_SetBaudRate(struct device *handle, unsigned int baud_rate)
 {
     CHECK_HANDLE;
     if (baud_rate == 0 || baud_rate > 3000000) return FT_INVALID_BAUD_RATE;
@@ -117,7 +117,7 @@ int FT_SetBaudRate(int handle, unsigned int baud_rate)
     return FT_OK;
 }
 
-int FT_SetDataCharacteristics(int handle, unsigned char word_length, unsigned char stop_bits,
+int FT_SetDataCharacteristics(struct device *handle, unsigned char word_length, unsigned char stop_bits,
                               unsigned char parity)
 {
     CHECK_HANDLE;
@@ -127,7 +127,7 @@ int FT_SetDataCharacteristics(int handle, unsigned char word_length, unsigned ch
     return FT_OK;
 }
 
-int FT_SetFlowControl(int handle, int flow, unsigned char xon, unsigned char xoff)
+int FT_SetFlowControl(struct device *handle, int flow, unsigned char xon, unsigned char xoff)
 {
     CHECK_HANDLE;
     DEVICE.flow = flow;
@@ -136,14 +136,14 @@ int FT_SetFlowControl(int handle, int flow, unsigned char xon, unsigned char xof
     return FT_OK;
 }
 
-int FT_Purge(int handle, unsigned int mask)
+int FT_Purge(struct device *handle, unsigned int mask)
 {
     CHECK_HANDLE;
     if (mask & FT_PURGE_RX) DEVICE.length = 0;
     return FT_OK;
 }
 
-int FT_GetQueueStatus(int handle, unsigned int *rx_bytes)
+int FT_GetQueueStatus(struct device *handle, unsigned int *rx_bytes)
 {
     CHECK_HANDLE;
     *rx_bytes = DEVICE.length;

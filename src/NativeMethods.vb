@@ -8,7 +8,7 @@ Friend NotInheritable Class NativeMethods
     ''' changes what the other arguments mean. This overload takes the count by reference, and
     ''' the string argument goes unused.
     ''' </summary>
-    <System.Runtime.InteropServices.DllImport("FTD2XX.DLL", _
+    <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
              EntryPoint:="FT_ListDevices", _
              CharSet:=System.Runtime.InteropServices.CharSet.Unicode)> _
     Friend Shared Function FT_GetNumberOfDevices(ByRef lngNumberOfDevices As Integer, _
@@ -20,7 +20,7 @@ Friend NotInheritable Class NativeMethods
     ''' Same entry point as FT_GetNumberOfDevices. Here the first argument is a device index
     ''' passed by value, and the flags say which string to return for it.
     ''' </summary>
-    <System.Runtime.InteropServices.DllImport("FTD2XX.DLL", _
+    <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
     EntryPoint:="FT_ListDevices", _
     CharSet:=System.Runtime.InteropServices.CharSet.Ansi)> _
     Friend Shared Function FT_GetDeviceString(ByVal lngDeviceIndex As Integer, _
@@ -32,7 +32,7 @@ Friend NotInheritable Class NativeMethods
     ''' VBByRefStr lets the driver write into the caller's string and copies the result back.
     ''' The strings passed in must already be long enough for the serial number and description.
     ''' </summary>
-    <System.Runtime.InteropServices.DllImport("FTD2XX.DLL", _
+    <System.Runtime.InteropServices.DllImport("FTD2XX.dll", _
           EntryPoint:="FT_GetDeviceInfo", _
           CharSet:=System.Runtime.InteropServices.CharSet.Ansi, _
           ExactSpelling:=True, _

@@ -9,7 +9,7 @@ Public Class MainForm
     ' The open device's handle; 0 when none is open.
     Private lngHandle As IntPtr
 
-    ' Shows a non-zero D2XX status with the call's name; the job goes on only when it is FT_OK.
+    ' Shows a non-zero D2XX status with the call's name; the caller goes on only when it is FT_OK.
     Private Function StatusOK(ByVal strCall As String, ByVal lngStatus As Integer) As Boolean
         If lngStatus <> 0 Then lblStatus.Text = strCall & " failed with status " & lngStatus
         Return lngStatus = 0

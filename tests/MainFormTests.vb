@@ -1,4 +1,4 @@
-' Each job as a user runs it, on the stand-in driver of stubs/ with two loopback devices.
+' What the window does as a user runs it, on the stand-in driver of stubs/ with two loopback devices.
 Public Class MainFormTests
     Private Shared Sub WithForm(ByVal objTest As Action(Of MainForm))
         Environment.SetEnvironmentVariable("FTD2XX_DEVICES", "FT000001:Loopback A;FT000002:Loopback B")
